@@ -1,0 +1,59 @@
+Imports System.Net.Http
+
+Module Regrid
+    Private serilizer As New System.Web.Script.Serialization.JavaScriptSerializer
+
+    Class Suggestion
+        Public owner As String
+        Public path As String
+        Public score As String
+        Public headline As String
+        Public context As String
+    End Class
+    ''' <summary>
+    ''' Returns the first result that has an owner, headline and context, whose owner has no "inc",
+    ''' "llc" or "trust" word, whose path starts with /us/{state}, and whose headline starts with
+    ''' the house number. Otherwise returns Nothing.
+    ''' </summary>
+    Function Suggest(street As String, state As String) As Suggestion
+        state = state.ToLower
+        street = street.ToLower
+        Dim house As String = street.Split(" ").FirstOrDefault
+
+        If house Is Nothing Then
+            Return Nothing
+        End If
+
+
+        Using HttpClient As HttpClient = New HttpClient
+            Dim query = $"{street},{state}"
+
+            Dim url = $"https://app.regrid.com/search.json?query={query}&autocomplete=1&context=/us&strict=false"
+
+            ' Blocks on the request, and Redfin.SaveRecords calls this from parallel workers.
+            Dim Response = HttpClient.GetAsync(url).Result
+
+            Dim Content = Response.Content.ReadAsStringAsync.Result
+            Dim Json = serilizer.Deserialize(Of List(Of Suggestion))(Content)
+
+            Dim current As New List(Of Suggestion)
+            For Each Result In Json
+                If Result.owner IsNot Nothing AndAlso Result.headline IsNot Nothing AndAlso Result.context IsNot Nothing Then
+                    Dim OwnerArr = Result.owner.ToLower.Split(" ")
+                    Dim hasEnding = OwnerArr.Any(Function(O) O = "inc" OrElse O = "llc" OrElse O = "trust")
+                    Dim cont = Result.context.ToLower
+                    ' The headline test is a prefix match, so house "12" also accepts "123 ...".
+                    If Not hasEnding AndAlso Result.path.StartsWith($"/us/{state}") AndAlso Result.headline.StartsWith(house) Then
+                        current.Add(Result)
+                    End If
+                End If
+            Next
+
+            Dim FirstSuggestion As Suggestion = current.FirstOrDefault
+
+            Return FirstSuggestion
+        End Using
+
+    End Function
+
+End Module
