@@ -5,6 +5,7 @@ Module Redfin
     ''' The service prefixes its JSON with this marker, which must be stripped before deserializing.
     ''' </summary>
     Private StartChunk As String = "{}&&"
+    Private Site As String = If(Environment.GetEnvironmentVariable("REDFIN_URL"), "https://www.redfin.com")
 
     Class getSuggestion
         Public payload As payload
@@ -33,7 +34,7 @@ Module Redfin
         ' Sets TLS 1.2 for the whole process before the HTTPS request.
         Net.ServicePointManager.SecurityProtocol = Net.SecurityProtocolType.Tls12
         Using DL As New Net.WebClient
-            Dim URL As String = $"https://www.redfin.com/stingray/do/location-autocomplete?location={Search}&v=2"
+            Dim URL As String = $"{Site}/stingray/do/location-autocomplete?location={Search}&v=2"
             Dim Json As String = DL.DownloadString(URL)
             If Json.StartsWith(StartChunk) Then Json = Json.Substring(StartChunk.Length, Json.Length - StartChunk.Length)
 
@@ -70,7 +71,7 @@ Module Redfin
         params.Add("uipt", "1")
         params.Add("v", "8")
 
-        Dim Prefix = "https://www.redfin.com/stingray/api/gis?"
+        Dim Prefix = $"{Site}/stingray/api/gis?"
 
         Dim stringified = New Text.StringBuilder(Prefix)
 

@@ -2,6 +2,7 @@ Imports System.Net.Http
 
 Module Regrid
     Private serilizer As New System.Web.Script.Serialization.JavaScriptSerializer
+    Private Site As String = If(Environment.GetEnvironmentVariable("REGRID_URL"), "https://app.regrid.com")
 
     Class Suggestion
         Public owner As String
@@ -28,7 +29,7 @@ Module Regrid
         Using HttpClient As HttpClient = New HttpClient
             Dim query = $"{street},{state}"
 
-            Dim url = $"https://app.regrid.com/search.json?query={query}&autocomplete=1&context=/us&strict=false"
+            Dim url = $"{Site}/search.json?query={query}&autocomplete=1&context=/us&strict=false"
 
             ' Blocks on the request, and Redfin.SaveRecords calls this from parallel workers.
             Dim Response = HttpClient.GetAsync(url).Result

@@ -4,6 +4,8 @@ Public Class SearchPeopleFree
 
     Inherits People
 
+    Private Shared ReadOnly Site As String = If(Environment.GetEnvironmentVariable("SEARCHPEOPLEFREE_URL"), "https://www.searchpeoplefree.com")
+
     Public Sub New()
     End Sub
 
@@ -19,7 +21,7 @@ Public Class SearchPeopleFree
 
         ' The URL is lowercased and spaces become hyphens, so "123 Main St" in Austin becomes
         ' .../{state}/austin/main-st/123.
-        Dim URL As String = $"https://www.searchpeoplefree.com/address/{Data.mail_state2}/{Data.scity}/{String.Join("-", A)}/{Num}".ToLower.Replace(" ", "-")
+        Dim URL As String = $"{Site}/address/{Data.mail_state2}/{Data.scity}/{String.Join("-", A)}/{Num}".ToLower.Replace(" ", "-")
         Return URL
     End Function
 
