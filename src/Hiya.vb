@@ -31,7 +31,7 @@ Public Module Hiya
             Dim dateTime As System.DateTime = New DateTime(1970, 1, 1, 0, 0, 0, DateTimeKind.Utc)
             Dim ExpireDate As DateTime = dateTime.AddSeconds(CDbl(Payload.exp))
             ' A token counts as valid only if it expires more than ten minutes from now.
-            Return Now.AddMinutes(10) < ExpireDate
+            Return Date.UtcNow.AddMinutes(10) < ExpireDate
         Catch ex As Exception
             Return False
         End Try

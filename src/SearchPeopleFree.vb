@@ -123,8 +123,10 @@ Public Class SearchPeopleFree
                             Dim Nums = AvaibleData(Velue + 1).InnerText.Replace(vbLf, String.Empty).Split(vbCr).Where(Function(Num) Num.Contains("(") AndAlso Not Num.Contains("(972")).Select(Function(Num) Num.Replace(" ", String.Empty)).ToArray
                             Nums = Hiya.Filter(Data.owner, Nums, HiyaToken, Hiya_Installation_Id)
                             ' Verify is true only when more than one number is left after the Hiya
-                            ' filter. It reflects the last number list seen.
+                            ' filter, and then the first number left is stored. It reflects the last
+                            ' number list seen.
                             Verify = Nums.Length > 1
+                            If Verify Then Data.Wireless_1_hiya_verified = Nums(1)
                         ElseIf Nod.InnerText.ToLower.Contains("spouse") Then
                             ' Relative lines must contain a space and be longer than 5 characters.
                             ' Only the first two are stored.
