@@ -9,20 +9,21 @@ End Enum
 
 Public Class FreeSqlBuilder
     Private ConnectionString As String
-    Private AutoSync As Boolean
 
     Public Function UseConnectionString(type As DataType, connectionString As String) As FreeSqlBuilder
         Me.ConnectionString = connectionString
         Return Me
     End Function
 
+    ''' <summary>
+    ''' FinderBot syncs each table itself through CodeFirst.SyncStructure, so this changes nothing.
+    ''' </summary>
     Public Function UseAutoSyncStructure(value As Boolean) As FreeSqlBuilder
-        AutoSync = value
         Return Me
     End Function
 
     Public Function Build() As SqliteOrm
-        Return New SqliteOrm(ConnectionString, AutoSync)
+        Return New SqliteOrm(ConnectionString)
     End Function
 End Class
 
@@ -33,12 +34,10 @@ Public Class SqliteOrm
     Implements IDisposable
 
     Private ReadOnly Connection As SqliteConnection
-    Private ReadOnly AutoSync As Boolean
 
-    Sub New(connectionString As String, autoSync As Boolean)
+    Sub New(connectionString As String)
         Connection = New SqliteConnection(connectionString)
         Connection.Open()
-        Me.AutoSync = autoSync
     End Sub
 
     Public ReadOnly Property CodeFirst As SqliteOrm
@@ -56,7 +55,6 @@ Public Class SqliteOrm
     End Sub
 
     Public Function [Select](Of T As New)() As List(Of T)
-        If AutoSync Then SyncStructure(GetType(T))
         Return Run($"SELECT * FROM ""{GetType(T).Name}""",
                    Function(Command)
                        Dim Rows As New List(Of T)
@@ -76,7 +74,6 @@ Public Class SqliteOrm
 
     Public Function Insert(Of T)(item As T) As PendingInsert
         Return New PendingInsert(Function()
-                                     If AutoSync Then SyncStructure(GetType(T))
                                      Dim Props = GetType(T).GetProperties
                                      Dim Sql = $"INSERT INTO ""{GetType(T).Name}"" ({String.Join(", ", Props.Select(Function(P) $"""{P.Name}"""))}) VALUES ({String.Join(", ", Props.Select(Function(P) "@" & P.Name))})"
                                      Return Run(Sql, Function(Command)
