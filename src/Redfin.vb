@@ -123,7 +123,7 @@ Module Redfin
                                         ' removed along with its space. For example, "12 Oak St"
                                         ' gives house "12" and street "Oak St".
                                         Dim rawHouse = rawStreet.Split(" ").First
-                                        Dim street As String = rawStreet.Replace(rawHouse & " ", String.Empty)
+                                        Dim street As String = If(rawStreet.StartsWith(rawHouse & " "), rawStreet.Substring(rawHouse.Length + 1), rawStreet)
 
 
                                         If Not Caches.Any(Function(R) R.street = street AndAlso R.house = rawHouse) Then
@@ -141,13 +141,13 @@ Module Redfin
                                                 SQLConnection.Insert(Of Cache.OwnerCach)(NewRecord).ExecuteAffrows()
                                             End If
                                         End If
-                                        If I Mod 100 = 0 Then Logger.WriteLine($"{MaxRecord - I} Left...", ConsoleColor.Cyan)
-                                        I += 1
+                                        Dim Done = Threading.Interlocked.Increment(I) - 1
+                                        If Done Mod 100 = 0 Then Logger.WriteLine($"{MaxRecord - Done} Left...", ConsoleColor.Cyan)
                                     End Sub)
-            ' Disposed only after Parallel.ForEach returns, when every insert has finished.
-            CType(SQLConnection, IDisposable).Dispose()
             Logger.WriteLine("Completed", ConsoleColor.Green)
         End If
+        ' Disposed only after Parallel.ForEach returns, when every insert has finished.
+        CType(SQLConnection, IDisposable).Dispose()
 
     End Sub
 

@@ -14,7 +14,7 @@ Module Regrid
     ''' <summary>
     ''' Returns the first result that has an owner, headline and context, whose owner has no "inc",
     ''' "llc" or "trust" word, whose path starts with /us/{state}, and whose headline starts with
-    ''' the house number. Otherwise returns Nothing.
+    ''' the house number and a space. Otherwise returns Nothing.
     ''' </summary>
     Function Suggest(street As String, state As String) As Suggestion
         state = state.ToLower
@@ -27,7 +27,7 @@ Module Regrid
 
 
         Using HttpClient As HttpClient = New HttpClient
-            Dim query = $"{street},{state}"
+            Dim query = Uri.EscapeDataString($"{street},{state}")
 
             Dim url = $"{Site}/search.json?query={query}&autocomplete=1&context=/us&strict=false"
 
@@ -43,8 +43,8 @@ Module Regrid
                     Dim OwnerArr = Result.owner.ToLower.Split(" ")
                     Dim hasEnding = OwnerArr.Any(Function(O) O = "inc" OrElse O = "llc" OrElse O = "trust")
                     Dim cont = Result.context.ToLower
-                    ' The headline test is a prefix match, so house "12" also accepts "123 ...".
-                    If Not hasEnding AndAlso Result.path.StartsWith($"/us/{state}") AndAlso Result.headline.StartsWith(house) Then
+                    ' The trailing space keeps house "12" from accepting "123 ...".
+                    If Not hasEnding AndAlso Result.path.StartsWith($"/us/{state}") AndAlso Result.headline.StartsWith(house & " ") Then
                         current.Add(Result)
                     End If
                 End If

@@ -11,17 +11,17 @@ Public Class SearchPeopleFree
 
     Public Overrides Function GetLink(Data As OwnerRecords) As String
 
-        ' Single-character parts such as a lone "N" are dropped. For "123 Main St" the first part
-        ' "123" is the house number and "Main", "St" form the street.
-        Dim A As List(Of String) = Data.address.Split(" ").Where(Function(Part) Part.Length > 1).ToList
+        ' Single-character parts such as a lone "N" are dropped, except the house number. For
+        ' "123 Main St" the first part "123" is the house number and "Main", "St" form the street.
+        Dim A As List(Of String) = Data.address.Split(" ").Where(Function(Part, Index) Index = 0 OrElse Part.Length > 1).ToList
 
 
         Dim Num As String = A.First
         A.Remove(Num)
 
         ' The URL is lowercased and spaces become hyphens, so "123 Main St" in Austin becomes
-        ' .../{state}/austin/main-st/123.
-        Dim URL As String = $"{Site}/address/{Data.mail_state2}/{Data.scity}/{String.Join("-", A)}/{Num}".ToLower.Replace(" ", "-")
+        ' .../{state}/austin/main-st/123. The street is URL-encoded, so "#2" stays in the path.
+        Dim URL As String = $"{Site}/address/{Data.mail_state2}/{Data.scity}/{Uri.EscapeDataString(String.Join("-", A))}/{Num}".ToLower.Replace(" ", "-")
         Return URL
     End Function
 
@@ -34,8 +34,8 @@ Public Class SearchPeopleFree
         If Bod_Bath_Sqft IsNot Nothing Then
 
             ' Line breaks are normalized so that splitting on vbCr gives one fact per line. Each
-            ' value is the first word of its line.
-            For Each Lines As String In Bod_Bath_Sqft.Replace(vbCr, vbCrLf).Replace(vbLf, String.Empty).Replace(vbCrLf & vbCrLf, vbCrLf).Split(vbCr)
+            ' value is the first word of its trimmed line.
+            For Each Lines As String In Bod_Bath_Sqft.Replace(vbCr, vbCrLf).Replace(vbLf, String.Empty).Replace(vbCrLf & vbCrLf, vbCrLf).Split(vbCr).Select(Function(Line) Line.Trim)
                 If Lines.Contains("bed") Then Data.Bedrooms = Lines.Split(" ").First
                 If Lines.Contains("bath") Then Data.Bathrooms = Lines.Split(" ").First
                 ' Commas become dots, so "1,850 sq ft" is stored as "1.850".
@@ -50,7 +50,7 @@ Public Class SearchPeopleFree
             If YearBuilt IsNot Nothing Then
                 ' Year, lot size and land use all come from the first paragraph inside the content
                 ' div.
-                If Text.RegularExpressions.Regex.Match(YearBuilt.InnerText, "19[0-9]{2}").Success Then Data.Year_Built = Text.RegularExpressions.Regex.Match(YearBuilt.InnerText, "19[0-9]{2}").Value
+                If Text.RegularExpressions.Regex.Match(YearBuilt.InnerText, "(?<=built in )[0-9]{4}").Success Then Data.Year_Built = Text.RegularExpressions.Regex.Match(YearBuilt.InnerText, "(?<=built in )[0-9]{4}").Value
                 If Text.RegularExpressions.Regex.Match(YearBuilt.InnerText, "size of(.*?)sq ft").Success Then Data.Lot_Square_Feet = Text.RegularExpressions.Regex.Match(YearBuilt.InnerText, "size of(.*?)sq ft").Groups(1).Value.Replace(",", ".").Replace(" ", String.Empty)
                 If Text.RegularExpressions.Regex.Match(YearBuilt.InnerText, "is a (.*?) home").Success Then Data.Land_Use = Text.RegularExpressions.Regex.Match(YearBuilt.InnerText, "is a (.*?) home").Groups(1).Value
             End If
@@ -78,7 +78,7 @@ Public Class SearchPeopleFree
         If Possible_Owners IsNot Nothing AndAlso Possible_Owners.Count > 0 Then
             Dim PossibleOwnersNodes As New List(Of HtmlAgilityPack.HtmlNode)
             For Each Occupant In Possible_Owners
-                Dim add = Occupant.SelectSingleNode("//address/a").InnerText.Trim
+                Dim add = Occupant.SelectSingleNode(".//address/a").InnerText.Trim
                 ' The trailing space keeps house number "12" from matching an address that starts
                 ' with "123".
                 Dim Num2 As String = (Data.address.Split(" ").First & " ")

@@ -4,6 +4,7 @@ Public Module Setting
     Private Config As String = String.Empty
 
     Public Sub Setings(that As Form, Optional settings As String = "settings.txt")
+        Setting.settings = settings
         Load(that, settings)
         ' Settings are restored once when Setings is called and saved when the form closes.
         AddHandler that.FormClosing, AddressOf That_FormClosing
@@ -43,22 +44,22 @@ Public Module Setting
     Public Sub Save(that As Control)
         Config = String.Empty
         InitConfig(that.Controls)
-        ' This always writes to the module-level file "settings.txt", relative to the working
-        ' directory.
+        ' This writes to the file of the last Setings call, "settings.txt" by default, relative to
+        ' the working directory.
         System.IO.File.WriteAllText(settings, Config)
     End Sub
 
     Private Sub InitConfig(controls As Control.ControlCollection)
         For Each c As Control In controls
             If TypeOf c Is TextBox Then
-                ' Empty text boxes are not written, so loading leaves those fields unchanged.
-                If c.Text <> String.Empty Then Config &= String.Format("{0}={1}{2}", c.Name, c.Text, vbCrLf)
+                ' Empty text boxes are not written, so loading leaves those fields unchanged. A
+                ' multi-line text is URL-encoded, so it stays on one line.
+                If c.Text <> String.Empty Then Config &= String.Format("{0}={1}{2}", c.Name, If(CType(c, TextBox).Multiline, Uri.EscapeDataString(c.Text), c.Text), vbCrLf)
             ElseIf TypeOf c Is ComboBox Then
                 ' Combo boxes are saved as their selected index, not their text.
                 If CType(c, ComboBox).SelectedIndex > -1 Then Config &= String.Format("{0}={1}{2}", c.Name, CType(c, ComboBox).SelectedIndex, vbCrLf)
             ElseIf TypeOf c Is NumericUpDown Then
-                ' CInt rounds the value, so decimals are lost.
-                Config &= String.Format("{0}={1}{2}", c.Name, CInt(CType(c, NumericUpDown).Value), vbCrLf)
+                Config &= String.Format("{0}={1}{2}", c.Name, CType(c, NumericUpDown).Value, vbCrLf)
             ElseIf TypeOf c Is TabControl Then ' Check if the control is a tab control
                 For Each t As TabPage In CType(c, TabControl).TabPages
                     If t.Controls.Count > 0 Then InitConfig(t.Controls)
@@ -72,14 +73,16 @@ Public Module Setting
 
     Private Sub setValue(controls As Control.ControlCollection, Name As String, Value As String)
         For Each c As Control In controls
-            ' The first control whose name matches ends the search at this level. Only TextBox and
-            ' NumericUpDown receive values.
+            ' The first control whose name matches ends the search at this level. Only TextBox,
+            ' ComboBox and NumericUpDown receive values.
             If c.Name = Name Then
                 If TypeOf c Is TextBox Then
-                    c.Text = Value
+                    c.Text = If(CType(c, TextBox).Multiline, Uri.UnescapeDataString(Value), Value)
+                ElseIf TypeOf c Is ComboBox Then
+                    CType(c, ComboBox).SelectedIndex = Integer.Parse(Value)
                 ElseIf TypeOf c Is NumericUpDown Then
-                    ' Integer.Parse throws if the stored value is not a whole number.
-                    CType(c, NumericUpDown).Value = Integer.Parse(Value)
+                    ' Decimal.Parse throws if the stored value is not a number.
+                    CType(c, NumericUpDown).Value = Decimal.Parse(Value)
                 End If
                 Exit For
 

@@ -26,8 +26,15 @@ Public Class RuleTests
     End Sub
 
     <Fact>
-    Sub SuggestDropsCompaniesAndOtherStates()
+    Sub SuggestDropsCompaniesAndOtherStatesAndKeepsTheUnit()
         Assert.Equal("SMITH JOHN A", Regrid.Suggest("1204 Oak St", "TX").owner)
+        Assert.Equal("KIM PAUL", Regrid.Suggest("9 Oak St #2", "TX").owner)
         Assert.Null(Regrid.Suggest("310 Pine Ave", "TX"))
+    End Sub
+
+    <Fact>
+    Sub GetLinkKeepsAOneDigitHouseAndEncodesTheStreet()
+        Dim Record As New OwnerRecords With {.address = "9 N Oak St #2", .mail_state2 = "TX", .scity = "austin"}
+        Assert.EndsWith("/address/tx/austin/oak-st-%232/9", New SearchPeopleFree().GetLink(Record))
     End Sub
 End Class

@@ -11,7 +11,7 @@ Public Module Program
     End Class
 
     Public Class Resident
-        Public name, age As String
+        Public name, age, address As String
         Public phones, relatives, wireless As New List(Of String)
     End Class
 
@@ -59,7 +59,7 @@ Public Module Program
             Case "search.json"
                 ' Like a loose search, it answers the parcels of every state whose address starts
                 ' with the query's street.
-                Dim Street = Query("query").Substring(0, Query("query").LastIndexOf(","))
+                Dim Street = Query("query").Split(","c).First
                 Dim Parcels = Homes.Where(Function(H) $"{H.house} {H.street}".ToLower.StartsWith(Street.ToLower)).Select(Function(H) New With {.owner = H.owner, .path = $"/us/{Slug(H.state)}/{Slug(H.city)}/{H.house}", .score = "1", .headline = $"{H.house} {H.street}", .context = $"{H.city}, {H.state} {H.zip}"})
                 Return Serializer.Serialize(Parcels.ToArray)
             Case "address"
@@ -78,7 +78,7 @@ Public Module Program
     ''' </summary>
     Private Function AddressPage(home As Home) As String
         Dim Page As New Text.StringBuilder("<html><body>" & vbCrLf)
-        Page.Append($"<h2>{home.beds} beds&middot;{home.baths} baths&middot;{home.sqft} sq ft&middot;{home.value} est. value</h2>{vbCrLf}")
+        Page.Append($"<h2>{home.beds} beds &middot; {home.baths} baths &middot; {home.sqft} sq ft &middot; {home.value} est. value</h2>{vbCrLf}")
         Page.Append($"<div class=""content""><p>This home was built in {home.built} and has a lot size of {home.lot} sq ft. It is a {home.use} home.</p></div>{vbCrLf}")
         Page.Append($"<div class=""mb-3""><b>Ownership</b><div>{home.ownership}</div></div>{vbCrLf}")
         Page.Append($"<div class=""mb-3""><b>Subdivision</b><div>{home.subdivision}</div></div>{vbCrLf}")
@@ -86,7 +86,7 @@ Public Module Program
         For Each Person In home.residents
             Page.Append($"<article>{vbCrLf}<div class=""mb-1""><a href=""/find/{Slug(Person.name)}"">View details</a></div>{vbCrLf}")
             Page.Append($"<h2>{Person.name}<span>{home.city}, {home.state}</span></h2>{vbCrLf}")
-            Page.Append($"<address><a href=""#"">{home.house} {home.street}, {home.city}, {home.state} {home.zip}</a></address>{vbCrLf}")
+            Page.Append($"<address><a href=""#"">{If(Person.address, $"{home.house} {home.street}, {home.city}, {home.state} {home.zip}")}</a></address>{vbCrLf}")
             Page.Append($"<h3>Age{vbCrLf}{Person.age}</h3>{vbCrLf}")
             Page.Append($"<i>Phone numbers</i>{vbCrLf}<ul>{String.Join(vbCrLf, Person.phones.Select(Function(N) $"<li>{N}</li>"))}</ul>{vbCrLf}")
             Page.Append($"<i>Relatives, spouse and associates</i>{vbCrLf}<ul>{String.Join(vbCrLf, Person.relatives.Select(Function(N) $"<li>{N}</li>"))}</ul>{vbCrLf}</article>{vbCrLf}")
