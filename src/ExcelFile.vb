@@ -77,13 +77,13 @@ Public Module ExcelFile
         Dim SQLConnection = Builder.Build
         ' Creates the table when the file lacks it, so such a file yields an empty list.
         SQLConnection.CodeFirst.SyncStructure(GetType(Cache.OwnerCach))
-        Dim ZipCode = Path.GetFileName(Path.GetDirectoryName(SqlFile))
+        Dim State = Path.GetFileName(Path.GetDirectoryName(SqlFile))
         For Each Item In SQLConnection.Select(Of Cache.OwnerCach)().ToList
             Dim Record As New OwnerRecords
             Record.address = $"{Item.house} {Item.street}"
             ' Cleaned so it compares directly with names cleaned in GetBestMatch.
             Record.owner = Clean(Item.owner)
-            Record.mail_state2 = ZipCode
+            Record.mail_state2 = State
             Record.scity = Item.city
             Record.szip = Path.GetFileNameWithoutExtension(SqlFile)
             ORecord.Add(Record)

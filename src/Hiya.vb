@@ -28,8 +28,8 @@ Public Module Hiya
             End While
             Dim serializer As New System.Web.Script.Serialization.JavaScriptSerializer
             Dim Payload As JwtToken = serializer.Deserialize(Of JwtToken)(System.Text.Encoding.UTF8.GetString(Convert.FromBase64String(JWT)))
-            Dim dateTime As System.DateTime = New DateTime(1970, 1, 1, 0, 0, 0, DateTimeKind.Utc)
-            Dim ExpireDate As DateTime = dateTime.AddSeconds(CDbl(Payload.exp))
+            Dim Epoch As DateTime = New DateTime(1970, 1, 1, 0, 0, 0, DateTimeKind.Utc)
+            Dim ExpireDate As DateTime = Epoch.AddSeconds(CDbl(Payload.exp))
             ' A token counts as valid only if it expires more than ten minutes from now.
             Return Date.UtcNow.AddMinutes(10) < ExpireDate
         Catch ex As Exception
@@ -42,9 +42,9 @@ Public Module Hiya
     End Class
 
     Public Function Filter(FullName As String, Phones As String(), HiyaToken As String, InstallationId As String) As String()
-        Dim Exceptions As New List(Of String)
+        Dim Numbers As New List(Of String)
         ' The result always starts with an empty string, followed by the cleaned numbers.
-        Exceptions.Add(String.Empty)
+        Numbers.Add(String.Empty)
         Dim IsError As Boolean = False
         ' Strips formatting, so "(555) 123-4567" becomes "5551234567".
         Phones = Phones.Select(Function(P) P.Replace("-", "").Replace("(", "").Replace(")", "").Replace(" ", "")).ToArray
@@ -52,8 +52,8 @@ Public Module Hiya
             Exit For
         Next
         ' Numbers that are empty after cleaning are left out.
-        Exceptions.AddRange(Phones.Where(Function(P) P <> Exceptions(0)).ToArray)
-        Return Exceptions.ToArray
+        Numbers.AddRange(Phones.Where(Function(P) P <> Numbers(0)).ToArray)
+        Return Numbers.ToArray
     End Function
 
 End Module

@@ -84,14 +84,14 @@ Module Redfin
         Dim Directory = $"Cache/Owners/{State}"
         IO.Directory.CreateDirectory(Directory)
         ' Slashes are flipped for the SQLite connection string, as in ExcelFile.Read.
-        Dim SearchFor As String = IO.Path.GetFullPath(IO.Path.Combine(Directory, $"{zipcode}.sqlite3")).Replace("\", "/")
+        Dim CachePath As String = IO.Path.GetFullPath(IO.Path.Combine(Directory, $"{zipcode}.sqlite3")).Replace("\", "/")
         Dim JsonFolder = $"C:\Users\{Environment.UserName}\AppData\Local\Temp"
         IO.Directory.CreateDirectory(JsonFolder)
         ' The listing JSON is saved per zip code and reused on every later run. A new download
         ' happens only when this file is gone.
         Dim JsonPath As String = IO.Path.Combine(JsonFolder, $"{zipcode}.json")
         Dim Builder As New FreeSql.FreeSqlBuilder
-        Builder.UseConnectionString(FreeSql.DataType.Sqlite, $"Data Source={SearchFor}")
+        Builder.UseConnectionString(FreeSql.DataType.Sqlite, $"Data Source={CachePath}")
         Builder.UseAutoSyncStructure(True)
         Dim SQLConnection = Builder.Build
         SQLConnection.CodeFirst.SyncStructure(GetType(Cache.OwnerCach))

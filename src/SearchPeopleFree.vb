@@ -44,15 +44,15 @@ Public Class SearchPeopleFree
             Next
         End If
 
-        Dim Years = doc.DocumentNode.SelectSingleNode("//div[@class='content']")
-        If Years IsNot Nothing Then
-            Dim YearBuilt = Years.SelectSingleNode(".//p")
-            If YearBuilt IsNot Nothing Then
+        Dim Content = doc.DocumentNode.SelectSingleNode("//div[@class='content']")
+        If Content IsNot Nothing Then
+            Dim Paragraph = Content.SelectSingleNode(".//p")
+            If Paragraph IsNot Nothing Then
                 ' Year, lot size and land use all come from the first paragraph inside the content
                 ' div.
-                If Text.RegularExpressions.Regex.Match(YearBuilt.InnerText, "(?<=built in )[0-9]{4}").Success Then Data.Year_Built = Text.RegularExpressions.Regex.Match(YearBuilt.InnerText, "(?<=built in )[0-9]{4}").Value
-                If Text.RegularExpressions.Regex.Match(YearBuilt.InnerText, "size of(.*?)sq ft").Success Then Data.Lot_Square_Feet = Text.RegularExpressions.Regex.Match(YearBuilt.InnerText, "size of(.*?)sq ft").Groups(1).Value.Replace(",", ".").Replace(" ", String.Empty)
-                If Text.RegularExpressions.Regex.Match(YearBuilt.InnerText, "is a (.*?) home").Success Then Data.Land_Use = Text.RegularExpressions.Regex.Match(YearBuilt.InnerText, "is a (.*?) home").Groups(1).Value
+                If Text.RegularExpressions.Regex.Match(Paragraph.InnerText, "(?<=built in )[0-9]{4}").Success Then Data.Year_Built = Text.RegularExpressions.Regex.Match(Paragraph.InnerText, "(?<=built in )[0-9]{4}").Value
+                If Text.RegularExpressions.Regex.Match(Paragraph.InnerText, "size of(.*?)sq ft").Success Then Data.Lot_Square_Feet = Text.RegularExpressions.Regex.Match(Paragraph.InnerText, "size of(.*?)sq ft").Groups(1).Value.Replace(",", ".").Replace(" ", String.Empty)
+                If Text.RegularExpressions.Regex.Match(Paragraph.InnerText, "is a (.*?) home").Success Then Data.Land_Use = Text.RegularExpressions.Regex.Match(Paragraph.InnerText, "is a (.*?) home").Groups(1).Value
             End If
         End If
 
@@ -63,11 +63,11 @@ Public Class SearchPeopleFree
 
                 Dim B = n.SelectSingleNode(".//b")
                 If B IsNot Nothing Then
-                    Dim KeyA As String = B.InnerText.ToLower.Trim()
+                    Dim Key As String = B.InnerText.ToLower.Trim()
                     Dim Value As String = n.SelectSingleNode(".//div").InnerText
-                    If KeyA = "ownership" Then Data.Ownership_Type = Value
-                    If KeyA = "subdivision" Then Data.Subdivision = WebUtility.HtmlDecode(Value).Replace(",", " ")
-                    If KeyA = "current owners" Then Data.Occupancy_Type = Value
+                    If Key = "ownership" Then Data.Ownership_Type = Value
+                    If Key = "subdivision" Then Data.Subdivision = WebUtility.HtmlDecode(Value).Replace(",", " ")
+                    If Key = "current owners" Then Data.Occupancy_Type = Value
                 End If
             Next
         End If
@@ -78,16 +78,16 @@ Public Class SearchPeopleFree
         If Possible_Owners IsNot Nothing AndAlso Possible_Owners.Count > 0 Then
             Dim PossibleOwnersNodes As New List(Of HtmlAgilityPack.HtmlNode)
             For Each Occupant In Possible_Owners
-                Dim add = Occupant.SelectSingleNode(".//address/a").InnerText.Trim
+                Dim Address = Occupant.SelectSingleNode(".//address/a").InnerText.Trim
                 ' The trailing space keeps house number "12" from matching an address that starts
                 ' with "123".
-                Dim Num2 As String = (Data.address.Split(" ").First & " ")
+                Dim House As String = (Data.address.Split(" ").First & " ")
 
-                Dim State = Occupant.SelectSingleNode(".//h2").InnerText.Replace(vbCrLf, String.Empty)
+                Dim Heading = Occupant.SelectSingleNode(".//h2").InnerText.Replace(vbCrLf, String.Empty)
                 ' An occupant is kept only if its heading ends with the uppercase mailing state
                 ' and its address starts with the house number.
-                Dim VerifyOwner As Boolean = State.EndsWith(Data.mail_state2.ToUpper)
-                VerifyOwner = VerifyOwner AndAlso add.StartsWith(Num2)
+                Dim VerifyOwner As Boolean = Heading.EndsWith(Data.mail_state2.ToUpper)
+                VerifyOwner = VerifyOwner AndAlso Address.StartsWith(House)
                 If VerifyOwner Then PossibleOwnersNodes.Add(Occupant)
             Next
 
@@ -106,10 +106,10 @@ Public Class SearchPeopleFree
                 Dim AvaibleData = PossibleOwnersNodes(BestOwner).ChildNodes.Where(Function(C) Not (C.Name <> "i" AndAlso C.Name <> "ul") OrElse C.Name = "h3").ToArray
 
 
-                For Velue As Integer = 0 To AvaibleData.Count - 1
-                    Dim Nod As HtmlAgilityPack.HtmlNode = AvaibleData(Velue)
-                    If Nod.Name = "h3" Then
-                        Dim OwnerDetails = Nod.InnerText.Trim.Replace(vbLf, String.Empty).Split(vbCr)
+                For Index As Integer = 0 To AvaibleData.Count - 1
+                    Dim Node As HtmlAgilityPack.HtmlNode = AvaibleData(Index)
+                    If Node.Name = "h3" Then
+                        Dim OwnerDetails = Node.InnerText.Trim.Replace(vbLf, String.Empty).Split(vbCr)
                         ' The age is the first detail line that parses as an integer.
                         Dim age = OwnerDetails.Where(Function(A) Integer.TryParse(A, Nothing)).ToArray.FirstOrDefault
 
@@ -117,20 +117,20 @@ Public Class SearchPeopleFree
                             Data.Age = age
                         End If
 
-                    ElseIf Nod.Name = "i" Then
-                        If Nod.InnerText.ToLower.Contains("number") Then
+                    ElseIf Node.Name = "i" Then
+                        If Node.InnerText.ToLower.Contains("number") Then
                             ' <i class="far fa-mobile-alt mt-3 mb-2"></i>
-                            Dim Nums = AvaibleData(Velue + 1).InnerText.Replace(vbLf, String.Empty).Split(vbCr).Where(Function(Num) Num.Contains("(") AndAlso Not Num.Contains("(972")).Select(Function(Num) Num.Replace(" ", String.Empty)).ToArray
+                            Dim Nums = AvaibleData(Index + 1).InnerText.Replace(vbLf, String.Empty).Split(vbCr).Where(Function(Num) Num.Contains("(") AndAlso Not Num.Contains("(972")).Select(Function(Num) Num.Replace(" ", String.Empty)).ToArray
                             Nums = Hiya.Filter(Data.owner, Nums, HiyaToken, Hiya_Installation_Id)
                             ' Verify is true only when more than one number is left after the Hiya
                             ' filter, and then the first number left is stored. It reflects the last
                             ' number list seen.
                             Verify = Nums.Length > 1
                             If Verify Then Data.Wireless_1_hiya_verified = Nums(1)
-                        ElseIf Nod.InnerText.ToLower.Contains("spouse") Then
+                        ElseIf Node.InnerText.ToLower.Contains("spouse") Then
                             ' Relative lines must contain a space and be longer than 5 characters.
                             ' Only the first two are stored.
-                            Dim Fams = AvaibleData(Velue + 1).InnerText.Replace(vbLf, String.Empty).Split(vbCr).ToArray.Where(Function(Fam) Fam.Contains(" ") AndAlso Fam.Length > 5).ToArray
+                            Dim Fams = AvaibleData(Index + 1).InnerText.Replace(vbLf, String.Empty).Split(vbCr).ToArray.Where(Function(Fam) Fam.Contains(" ") AndAlso Fam.Length > 5).ToArray
 
                             If Fams.Length > 0 Then Data.Relative_1 = Fams(0)
                             If Fams.Length > 1 Then Data.Relative_2 = Fams(1)
