@@ -88,7 +88,7 @@ Public Module ExcelFile
             Record.szip = Path.GetFileNameWithoutExtension(SqlFile)
             ORecord.Add(Record)
         Next
-        CType(SQLConnection, IDisposable).Dispose()
+        SQLConnection.Dispose()
         ' Deletes the copy and the empty file that GetTempFileName made for its name.
         File.Delete(Temp)
         File.Delete(Path.ChangeExtension(Temp, Nothing))

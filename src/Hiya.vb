@@ -29,7 +29,7 @@ Public Module Hiya
             Dim serializer As New System.Web.Script.Serialization.JavaScriptSerializer
             Dim Payload As JwtToken = serializer.Deserialize(Of JwtToken)(System.Text.Encoding.UTF8.GetString(Convert.FromBase64String(JWT)))
             Dim Epoch As DateTime = New DateTime(1970, 1, 1, 0, 0, 0, DateTimeKind.Utc)
-            Dim ExpireDate As DateTime = Epoch.AddSeconds(CDbl(Payload.exp))
+            Dim ExpireDate As DateTime = Epoch.AddSeconds(Payload.exp)
             ' A token counts as valid only if it expires more than ten minutes from now.
             Return Date.UtcNow.AddMinutes(10) < ExpireDate
         Catch ex As Exception
@@ -45,7 +45,6 @@ Public Module Hiya
         Dim Numbers As New List(Of String)
         ' The result always starts with an empty string, followed by the cleaned numbers.
         Numbers.Add(String.Empty)
-        Dim IsError As Boolean = False
         ' Strips formatting, so "(555) 123-4567" becomes "5551234567".
         Phones = Phones.Select(Function(P) P.Replace("-", "").Replace("(", "").Replace(")", "").Replace(" ", "")).ToArray
         For Each P In Phones

@@ -15,7 +15,7 @@ Public Module NameMatcher
     ''' Scores every list name against the owner and returns the index of the first top scorer.
     ''' Returns -1 for an empty list or a best score below 1.
     ''' </summary>
-    Function GetBestMatch(Owner As String, NameList As String()) As String
+    Function GetBestMatch(Owner As String, NameList As String()) As Integer
         If NameList.Count = 0 Then Return -1
 
         Dim List = NameList.Select(Function(Name) Clean(Name).Split(" ")).ToArray

@@ -147,7 +147,7 @@ Module Redfin
             Logger.WriteLine("Completed", ConsoleColor.Green)
         End If
         ' Disposed only after Parallel.ForEach returns, when every insert has finished.
-        CType(SQLConnection, IDisposable).Dispose()
+        SQLConnection.Dispose()
 
     End Sub
 

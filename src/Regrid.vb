@@ -42,7 +42,6 @@ Module Regrid
                 If Result.owner IsNot Nothing AndAlso Result.headline IsNot Nothing AndAlso Result.context IsNot Nothing Then
                     Dim OwnerArr = Result.owner.ToLower.Split(" ")
                     Dim hasEnding = OwnerArr.Any(Function(O) O = "inc" OrElse O = "llc" OrElse O = "trust")
-                    Dim cont = Result.context.ToLower
                     ' The trailing space keeps house "12" from accepting "123 ...".
                     If Not hasEnding AndAlso Result.path.StartsWith($"/us/{state}") AndAlso Result.headline.StartsWith(house & " ") Then
                         current.Add(Result)

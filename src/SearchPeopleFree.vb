@@ -93,7 +93,7 @@ Public Class SearchPeopleFree
 
             Dim PossibleOnwerNames = PossibleOwnersNodes.Select(Function(A) A.SelectSingleNode(".//h2").FirstChild.InnerText.Replace(vbCrLf, String.Empty)).ToArray
 
-            Dim BestOwner As String = NameMatcher.GetBestMatch(Data.owner, PossibleOnwerNames)
+            Dim BestOwner As Integer = NameMatcher.GetBestMatch(Data.owner, PossibleOnwerNames)
 
             ' A result of -1 is taken to mean that no candidate name matched. The same index then
             ' selects the article in PossibleOwnersNodes.
@@ -103,7 +103,7 @@ Public Class SearchPeopleFree
 
                 ' Only the i, ul and h3 children are kept, in document order. Each i label is read
                 ' together with the node right after it, its list.
-                Dim AvaibleData = PossibleOwnersNodes(BestOwner).ChildNodes.Where(Function(C) Not (C.Name <> "i" AndAlso C.Name <> "ul") OrElse C.Name = "h3").ToArray
+                Dim AvaibleData = PossibleOwnersNodes(BestOwner).ChildNodes.Where(Function(C) C.Name = "i" OrElse C.Name = "ul" OrElse C.Name = "h3").ToArray
 
 
                 For Index As Integer = 0 To AvaibleData.Count - 1
@@ -130,7 +130,7 @@ Public Class SearchPeopleFree
                         ElseIf Node.InnerText.ToLower.Contains("spouse") Then
                             ' Relative lines must contain a space and be longer than 5 characters.
                             ' Only the first two are stored.
-                            Dim Fams = AvaibleData(Index + 1).InnerText.Replace(vbLf, String.Empty).Split(vbCr).ToArray.Where(Function(Fam) Fam.Contains(" ") AndAlso Fam.Length > 5).ToArray
+                            Dim Fams = AvaibleData(Index + 1).InnerText.Replace(vbLf, String.Empty).Split(vbCr).Where(Function(Fam) Fam.Contains(" ") AndAlso Fam.Length > 5).ToArray
 
                             If Fams.Length > 0 Then Data.Relative_1 = Fams(0)
                             If Fams.Length > 1 Then Data.Relative_2 = Fams(1)

@@ -11,7 +11,7 @@ Public Class CacheTests
         SQLConnection.CodeFirst.SyncStructure(GetType(Cache.OwnerCach))
         Dim Row As New Cache.OwnerCach With {.house = "12", .street = "Oak St", .city = "austin", .owner = "SMITH, JOHN A."}
         Assert.Equal(1, SQLConnection.Insert(Of Cache.OwnerCach)(Row).ExecuteAffrows())
-        CType(SQLConnection, IDisposable).Dispose()
+        SQLConnection.Dispose()
 
         Dim Record = ExcelFile.Read("Cache/Owners/TX/78701.sqlite3").Single
         Assert.Equal({"smith john a", "12 Oak St", "TX", "austin", "78701"}, {Record.owner, Record.address, Record.mail_state2, Record.scity, Record.szip})

@@ -3,9 +3,9 @@ Public Class RuleTests
 
     <Fact>
     Sub GetBestMatchTakesTheFirstTopScorerOrNone()
-        Assert.Equal("1", NameMatcher.GetBestMatch("smith john", {"Mary Smith", "John Smith", "John Smith"}))
-        Assert.Equal("-1", NameMatcher.GetBestMatch("j s", {"John Smith"}))
-        Assert.Equal("-1", NameMatcher.GetBestMatch("smith john", {}))
+        Assert.Equal(1, NameMatcher.GetBestMatch("smith john", {"Mary Smith", "John Smith", "John Smith"}))
+        Assert.Equal(-1, NameMatcher.GetBestMatch("j s", {"John Smith"}))
+        Assert.Equal(-1, NameMatcher.GetBestMatch("smith john", {}))
     End Sub
 
     Private Function Payload(Expires As DateTime) As String
