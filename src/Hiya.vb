@@ -28,8 +28,8 @@ Public Module Hiya
             End While
             Dim serializer As New System.Web.Script.Serialization.JavaScriptSerializer
             Dim Payload As JwtToken = serializer.Deserialize(Of JwtToken)(System.Text.Encoding.UTF8.GetString(Convert.FromBase64String(JWT)))
-            Dim Epoch As DateTime = New DateTime(1970, 1, 1, 0, 0, 0, DateTimeKind.Utc)
-            Dim ExpireDate As DateTime = Epoch.AddSeconds(Payload.exp)
+            Dim dateTime As System.DateTime = New DateTime(1970, 1, 1, 0, 0, 0, DateTimeKind.Utc)
+            Dim ExpireDate As DateTime = dateTime.AddSeconds(CDbl(Payload.exp))
             ' A token counts as valid only if it expires more than ten minutes from now.
             Return Date.UtcNow.AddMinutes(10) < ExpireDate
         Catch ex As Exception
